@@ -12,6 +12,8 @@ Partial Public Class BExSaveVariant
 
     Private pVariables As BExVariables
     Private pVarScreen As BExVarScreen
+    ' Key of the variant opened through its properties; saving under the new name replaces it.
+    Private pVariantKey As String
     Private Class ComboBoxEntry
         Private pKey, pText As String
         Public ReadOnly Property Key() As String
@@ -70,6 +72,7 @@ Partial Public Class BExSaveVariant
         If rdbNew.Checked Then
             If Not (Trim(txtVariantName.Text) = "") Then
                 lVariantText = txtVariantName.Text
+                If pVariantKey <> "" Then pVariables.DeleteVariant(pVariantKey)
             End If
         End If
         If rdbOverwrite.Checked Then
@@ -114,6 +117,16 @@ Partial Public Class BExSaveVariant
         pVariables = iVariableContainer
         pVarScreen = iVarScreen
         Init()
+    End Sub
+
+    ''' <summary>
+    ''' Opens the variant iVariantKey with its name iVariantName in the name field; OK saves the screen's values
+    ''' under the name then in the field, in place of that variant.
+    ''' </summary>
+    Public Sub New(ByVal iVariableContainer As BExVariables, ByVal iVarScreen As BExVarScreen, ByVal iVariantName As String, ByVal iVariantKey As String)
+        Me.New(iVariableContainer, iVarScreen)
+        txtVariantName.Text = iVariantName
+        pVariantKey = iVariantKey
     End Sub
 
     Private Sub Init()

@@ -992,7 +992,7 @@ Public NotInheritable Class BExVarScreen
                 LoadVariants()
             Else
 
-                Dim lSaveAsVariant As New BExSaveAsVariant(pVariables, Me)
+                Dim lSaveAsVariant As New BExSaveVariant(pVariables, Me)
 
                 lResult = lSaveAsVariant.ShowDialog()
 
@@ -1461,7 +1461,7 @@ Public NotInheritable Class BExVarScreen
     End Sub
 
     ''' <summary>
-    ''' Edits the selected variant through BExSaveAsVariant using its name and handle, and reloads
+    ''' Edits the selected variant through BExSaveVariant using its name and handle, and reloads
     ''' the list on OK. Any server message stops it before the dialog opens.
     ''' </summary>
     Private Sub InvokeProperties()
@@ -1482,7 +1482,7 @@ Public NotInheritable Class BExVarScreen
                 lVariantID = CType(cmbVariantList.SelectedItem, ComboBoxEntry).Key
 
                 'Here we are sending new value for Title
-                Dim lSaveAsVariant As New BExSaveAsVariant(pVariables, Me, lVariantName, lVariantID)
+                Dim lSaveAsVariant As New BExSaveVariant(pVariables, Me, lVariantName, lVariantID)
 
                 lResult = lSaveAsVariant.ShowDialog()
                 If lResult = DialogResult.OK Then LoadVariants()
@@ -1511,7 +1511,7 @@ Public NotInheritable Class BExVarScreen
                     DisplayErrors()
                     Return
                 End If
-                Dim lSaveAsVariant As New BExSaveAsVariant(pVariables, Me)
+                Dim lSaveAsVariant As New BExSaveVariant(pVariables, Me)
                 lResult = lSaveAsVariant.ShowDialog()
 
                 If lResult = DialogResult.OK Then
