@@ -523,7 +523,7 @@ Public NotInheritable Class BExVarPersonalize
 
     End Function
 
-    Private Sub ltvPersonalizedVariables_DoubleClick(ByVal iSender As Object, ByVal iEventArgs As System.EventArgs) Handles lblPersonalizedVariables.DoubleClick
+    Private Sub ltvPersonalizedVariables_DoubleClick(ByVal iSender As Object, ByVal iEventArgs As System.EventArgs) Handles ltvPersonalizedVariables.DoubleClick
         Dim lNextItemLeft As Integer
         Dim lCurrentItemXLeft As Integer = pX
         Dim lCurrentItemXRight As Integer = 0
@@ -536,7 +536,7 @@ Public NotInheritable Class BExVarPersonalize
         With CType(pSelectedItem.Tag, VariableSelections)
             lCurrentVariable = .Variable
         End With
-        If Not (lCurrentVariable.VarType = BExVariable.VariableType.VARTYP_CURRENCY) Or _
+        If Not (lCurrentVariable.VarType = BExVariable.VariableType.VARTYP_CURRENCY) And _
              Not (lCurrentVariable.VarType = BExVariable.VariableType.VARTYP_UNIT) Then
             Exit Sub
         End If
@@ -581,7 +581,7 @@ Public NotInheritable Class BExVarPersonalize
             With CType(ltvPersonalizedVariables.SelectedItems(0).Tag, VariableSelections)
                 lCurrentVariable = .Variable
             End With
-            If Not (lCurrentVariable.VarType = BExVariable.VariableType.VARTYP_CURRENCY) Or _
+            If Not (lCurrentVariable.VarType = BExVariable.VariableType.VARTYP_CURRENCY) And _
                  Not (lCurrentVariable.VarType = BExVariable.VariableType.VARTYP_UNIT) Then
                 cmdModifySelections.Enabled = True
             Else
@@ -710,8 +710,8 @@ Public NotInheritable Class BExVarPersonalize
     End Function
 
     Private Sub SetToolTip()
-        ttpPersonalizeVariables.SetToolTip(cmdMoveLeft, BExVariableTexts.MoveSelectedVariableToPersonalizedVariableCollection)
-        ttpPersonalizeVariables.SetToolTip(cmdMoveRight, BExVariableTexts.MovePersonalizedVariableToAvailableVariableCollection)
+        ttpPersonalizeVariables.SetToolTip(cmdMoveLeft, BExVariableTexts.MovePersonalizedVariableToAvailableVariableCollection)
+        ttpPersonalizeVariables.SetToolTip(cmdMoveRight, BExVariableTexts.MoveSelectedVariableToPersonalizedVariableCollection)
         ttpPersonalizeVariables.SetToolTip(Me, BExVariableTexts.DisplayTechnicalNamesAndDescriptions)
 
     End Sub
@@ -746,12 +746,12 @@ Public NotInheritable Class BExVarPersonalize
     End Sub
 
     ''' <summary>
-    ''' Enter copies the editor text into the cell and Escape hides the editor. Only the cell text
-    ''' changes, but that text decides whether cmdOk_Click processes the row.
+    ''' Enter copies the editor text into the cell and the row's selection, and Escape hides the
+    ''' editor. The cell text decides whether cmdOk_Click processes the row.
     ''' </summary>
     Private Sub txtValue_KeyPress(ByVal iSender As Object, ByVal iEventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtValue.KeyPress
         If iEventArgs.KeyChar = System.Convert.ToChar(Keys.Enter) Then
-            pSelectedItem.SubItems(pSubItemSelected).Text = txtValue.Text
+            SetEditedValue()
             txtValue.Hide()
         End If
         If iEventArgs.KeyChar = System.Convert.ToChar(Keys.Escape) Then
@@ -760,8 +760,23 @@ Public NotInheritable Class BExVarPersonalize
     End Sub
 
     Private Sub txtValue_LostFocus(ByVal iSender As Object, ByVal iEventArgs As System.EventArgs) Handles txtValue.LostFocus
-        pSelectedItem.SubItems(pSubItemSelected).Text = txtValue.Text
+        SetEditedValue()
         txtValue.Hide()
+    End Sub
+
+    ''' <summary>
+    ''' The typed text becomes the row's only selection, as the variable screen hands over a text
+    ''' box: cmdOk_Click personalizes its low text.
+    ''' </summary>
+    Private Sub SetEditedValue()
+        pSelectedItem.SubItems(pSubItemSelected).Text = txtValue.Text
+        Dim lVarSelections As VariableSelections = CType(pSelectedItem.Tag, VariableSelections)
+        Dim lSelectedValue As ISelFullSelectedValue = New SelSelectedValue
+        lSelectedValue.ValueLowText = txtValue.Text
+        lSelectedValue.ValueLowInt = txtValue.Text
+        lVarSelections.Selections = New SelSelectedValues("dummy")
+        lVarSelections.Selections.Add(lSelectedValue)
+        pSelectedItem.Tag = lVarSelections
     End Sub
 #End Region
 

@@ -941,10 +941,10 @@ Public NotInheritable Class BExVarScreen
         ' and adds the variable's stored values to that same collection.
         SetSelectorContext(iVariable)
 
-        ' Replaces the display format that SetSelectorContext took from SessionValues with
-        ' pDisplayMode, the format last chosen through BExTechTextDisplay1 on this instance. It
-        ' stays SEL_TPRESP_UNDEFINED until the mode is changed.
-        Me.pSelDropDown.SelectorContext.DisplayFormat = pDisplayMode
+        ' Once a format is chosen through BExTechTextDisplay1 on this instance, pDisplayMode
+        ' replaces the display format that SetSelectorContext took from SessionValues. Until then
+        ' it is SEL_TPRESP_UNDEFINED and the stored format stays.
+        If pDisplayMode <> SELTPresentation.SEL_TPRESP_UNDEFINED Then Me.pSelDropDown.SelectorContext.DisplayFormat = pDisplayMode
 
         Me.pnlAreaMiddle.Controls.Add(Me.pSelDropDown)
 
@@ -1230,6 +1230,8 @@ Public NotInheritable Class BExVarScreen
     ''' also when loading failed.
     ''' </summary>
     Private Sub SetValuesFromVariant()
+        ' Removing the chosen entry (DeleteVariant) leaves no item selected, and so no variant to load.
+        If cmbVariantList.SelectedItem Is Nothing Then Return
         Try
             ButtonsEnabled(False)
             pSelectedVariant = ""

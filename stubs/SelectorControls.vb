@@ -123,9 +123,10 @@ Namespace com.sap.bi.et.selector
         End Sub
 
         Private Sub TakeTypedValues()
-            If pText.ReadOnly OrElse pText.Text = pShownText Then Return
+            Dim lTyped As String = pText.Text
+            If pText.ReadOnly OrElse lTyped = pShownText Then Return
             RaiseEvent ContextNeeded(Me)
-            Selections = SelValueHelp.Parse(pText.Text, pContext)
+            Selections = SelValueHelp.Parse(lTyped, pContext)
         End Sub
     End Class
 
