@@ -47,7 +47,14 @@ Module Helpers
     Sub TypeInto(ByVal iDropDown As SelUICtrlDDBox, ByVal iText As String)
         Dim lBox As TextBox = iDropDown.Controls.OfType(Of TextBox).Single()
         lBox.Text = iText
-        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lBox, New Object() {New KeyEventArgs(Keys.Enter)})
+        Raise(lBox, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+    End Sub
+
+    ''' <summary>
+    ''' Raises a control's event through its On... method, as the user's mouse or keyboard does.
+    ''' </summary>
+    Sub Raise(ByVal iControl As Control, ByVal iMethod As String, ByVal iArgs As EventArgs)
+        GetType(Control).GetMethod(iMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(iControl, New Object() {iArgs})
     End Sub
 
     Function Values(ByVal iContainer As BExVariables, ByVal iVariable As String) As String
