@@ -548,7 +548,8 @@ Public NotInheritable Class BExVarPersonalize
                 Exit For
             End If
             lCurrentItemXRight = lLastItemXRight
-            lLastItemXRight = lLastItemXRight + ltvPersonalizedVariables.Columns(lNextItemLeft).Width
+            ' The next column's right edge; after the last column the loop ends anyway.
+            lLastItemXRight = lLastItemXRight + ltvPersonalizedVariables.Columns((lNextItemLeft + 1) Mod ltvPersonalizedVariables.Columns.Count).Width
         Next
         ' Column 0 holds the description and is never edited in place.
         If pSubItemSelected = 0 Then
@@ -556,7 +557,8 @@ Public NotInheritable Class BExVarPersonalize
         End If
 
         txtValue.Size = New Size(ltvPersonalizedVariables.Columns(pSubItemSelected).Width, pSelectedItem.Bounds.Bottom - pSelectedItem.Bounds.Top)
-        txtValue.Location = New Point(ltvPersonalizedVariables.Location.X + lCurrentItemXRight, ltvPersonalizedVariables.Location.Y + pSelectedItem.Bounds.Y)
+        ' The list lies in pnlRight, the editor on the form itself.
+        txtValue.Location = New Point(pnlRight.Left + ltvPersonalizedVariables.Location.X + lCurrentItemXRight, pnlRight.Top + ltvPersonalizedVariables.Location.Y + pSelectedItem.Bounds.Y)
         txtValue.Show()
         txtValue.Text = pSubItemText
         txtValue.SelectAll()
