@@ -27,6 +27,18 @@ Public Class ScreenTests
         lScreen.Close()
     End Sub
 
+    <Fact>
+    Public Sub GrowsWithTheRowsAndScrollsPast600Pixels()
+        Dim lExtra As String = String.Concat(Enumerable.Range(10, 20).Select(Function(lRank) "<variable name=""ZEXTRA" & lRank & """ text=""Extra"" infoobject=""0MATERIAL"" handle=""H1"" rank=""" & lRank & """ />"))
+        Dim lSmall As BExVarScreen = OpenScreen(NewContainer(DataFile()))
+        Dim lLarge As BExVarScreen = OpenScreen(NewContainer(DataFile("<variant key=""VARIANT_EU""", lExtra & "<variant key=""VARIANT_EU""")))
+        Assert.True(lLarge.Height > lSmall.Height)
+        Assert.True(lLarge.pnlAreaMiddle.DisplayRectangle.Height > lLarge.pnlAreaMiddle.ClientSize.Height)
+        Assert.False(lSmall.pnlAreaMiddle.DisplayRectangle.Height > lSmall.pnlAreaMiddle.ClientSize.Height)
+        lSmall.Close()
+        lLarge.Close()
+    End Sub
+
     <Theory>
     <InlineData("personalized=""true""", "rank=""1""")>
     <InlineData("<queryserver showPersVariable=""false"">", "<queryserver setVarValuesFromRange=""A1:B7"">")>
@@ -54,11 +66,13 @@ Public Class ScreenTests
         Dim lScreen As BExVarScreen = OpenScreen(lContainer)
         TypeInto(Dropdown(lScreen, "ZCOUNTRY"), "France")
         TypeInto(Dropdown(lScreen, "ZMATERIAL"), "M-100;M-200 - M-400")
+        TypeInto(Dropdown(lScreen, "ZCURRENCY"), "US Dollar [USD];[EUR] Euro;euro")
         lScreen.cmdOk.PerformClick()
         Assert.Equal(DialogResult.OK, lScreen.DialogResult)
         Assert.True(lContainer.Submitted)
         Assert.Equal("I EQ FR", Values(lContainer, "ZCOUNTRY"))
         Assert.Equal("I EQ M-100;I BT M-200 M-400", Values(lContainer, "ZMATERIAL"))
+        Assert.Equal("I EQ USD;I EQ EUR;I EQ EUR", Values(lContainer, "ZCURRENCY"))
         Assert.Equal("I EQ 20261215", Values(lContainer, "ZKEYDATE").Replace("  ", " I EQ ").Trim())
     End Sub
 
