@@ -55,7 +55,6 @@ Namespace com.sap.bi.et.analyzer.api
 
     Public Class BExDataProvider
         Public Property name() As String
-        Public Property QueryTitle() As String
         Public ReadOnly Property Request() As New BExRequest
     End Class
 

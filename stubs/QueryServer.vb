@@ -52,11 +52,11 @@ Namespace com.sap.bi.et.analyzer.api
             Next
             Dim lQueries As New Hashtable
             For Each lElement As XElement In lRoot.Elements("dataprovider")
-                Dim lProvider As New BExDataProvider With {.name = Attr(lElement, "name", ""), .QueryTitle = Attr(lElement, "query", "")}
+                Dim lProvider As New BExDataProvider With {.name = Attr(lElement, "name", "")}
                 lProvider.Request.Handle = Attr(lElement, "handle", "")
                 Application.DataProviders.Add(lProvider)
                 Application.Properties.DPListSaveAndReuseVar(lProvider.name) = CBool(Attr(lElement, "reuse", "false"))
-                lQueries(lProvider.Request.Handle) = lProvider.QueryTitle
+                lQueries(lProvider.Request.Handle) = Attr(lElement, "query", "")
             Next
             For Each lElement As XElement In lRoot.Elements("variable")
                 Dim lVariable As New BExVariable With {

@@ -69,15 +69,6 @@ Namespace com.sap.bi.et.selector
             End Set
         End Property
 
-        ''' <summary>
-        ''' The text the field shows; typed text not yet taken stays until Enter or leaving the field.
-        ''' </summary>
-        Public ReadOnly Property DisplayText() As String
-            Get
-                Return pText.Text
-            End Get
-        End Property
-
         Public Sub ChangeDisplayFormat(ByVal iFormat As SELTPresentation)
             pContext.DisplayFormat = iFormat
             ShowSelections()

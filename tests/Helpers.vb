@@ -42,6 +42,13 @@ Module Helpers
     End Function
 
     ''' <summary>
+    ''' The text a dropdown shows.
+    ''' </summary>
+    Function Shown(ByVal iDropDown As SelUICtrlDDBox) As String
+        Return iDropDown.Controls.OfType(Of TextBox).Single().Text
+    End Function
+
+    ''' <summary>
     ''' Types iText into an editable dropdown and presses Enter.
     ''' </summary>
     Sub TypeInto(ByVal iDropDown As SelUICtrlDDBox, ByVal iText As String)

@@ -48,7 +48,7 @@ Public Class PersonalizeTests
                                         End Sub)
         lScreen.cmdPersonalize.PerformClick()
         Assert.Equal(BExVariable.VariablePersonalization.NotPersonalized, CType(lContainer.SingleVariables("ZSALESORG"), BExVariable).Personalized)
-        Assert.Equal("Sales Org. Europe", Dropdown(lScreen, "ZSALESORG").DisplayText)
+        Assert.Equal("Sales Org. Europe", Shown(Dropdown(lScreen, "ZSALESORG")))
         lScreen.Close()
     End Sub
 

@@ -9,8 +9,8 @@ Public Class ScreenTests
         Assert.Equal({"Country(*)", "Calendar Year Interval", "Material Selection", "Currencies", "Key Date(*)", "Cost Center Hierarchy Node"}, Labels(lScreen).ToArray())
         Dim lGroups As List(Of String) = lScreen.pnlAreaMiddle.Controls.OfType(Of GroupBox).Where(Function(lBox) lBox.Visible).Select(Function(lBox) lBox.Text).ToList()
         Assert.Equal({"Cost Center Report (DP_COST)", "Sales Overview (DP_SALES)"}, lGroups.OrderBy(Function(lText) lText).ToArray())
-        Assert.Equal("Germany", Dropdown(lScreen, "ZCOUNTRY").DisplayText)
-        Assert.Equal("2024 - 2025", Dropdown(lScreen, "ZYEARS").DisplayText)
+        Assert.Equal("Germany", Shown(Dropdown(lScreen, "ZCOUNTRY")))
+        Assert.Equal("2024 - 2025", Shown(Dropdown(lScreen, "ZYEARS")))
         Assert.Equal("20261215", lScreen.pnlAreaMiddle.Controls.OfType(Of TextBox).Single().Text)
         lScreen.Close()
     End Sub
@@ -90,7 +90,7 @@ Public Class ScreenTests
         Assert.Equal({"Value XX does not exist for variable Country"}, lMessages.ToArray())
         Assert.False(lContainer.Submitted)
         Assert.Equal(DialogResult.None, lScreen.DialogResult)
-        Assert.Equal("XX", Dropdown(lScreen, "ZCOUNTRY").DisplayText)
+        Assert.Equal("XX", Shown(Dropdown(lScreen, "ZCOUNTRY")))
         lScreen.Close()
     End Sub
 
@@ -107,7 +107,7 @@ Public Class ScreenTests
         lScreen.cmdCheck.PerformClick()
         Assert.Equal({"Enter a value for variable Country", "Variable Currencies takes no ranges (EUR - USD)"}, lItems.Select(Function(lItem) lItem.SubItems(3).Text).OrderBy(Function(lText) lText).ToArray())
         Assert.All(lItems, Sub(lItem) Assert.Equal(0, lItem.ImageIndex))
-        Assert.Equal("Euro - US Dollar", Dropdown(lScreen, "ZCURRENCY").DisplayText)
+        Assert.Equal("Euro - US Dollar", Shown(Dropdown(lScreen, "ZCURRENCY")))
         lScreen.Close()
     End Sub
 
@@ -126,8 +126,8 @@ Public Class ScreenTests
         Dim lNames As String() = lScreen.cmbVariantList.Items.Cast(Of Object).Select(Function(lItem) lItem.ToString()).ToArray()
         Assert.Equal({"", "Europe 2024-2025", "United States"}, lNames.OrderBy(Function(lName) lName).ToArray())
         SelectVariant(lScreen, "United States")
-        Assert.Equal("United States", Dropdown(lScreen, "ZCOUNTRY").DisplayText)
-        Assert.Equal("US Dollar", Dropdown(lScreen, "ZCURRENCY").DisplayText)
+        Assert.Equal("United States", Shown(Dropdown(lScreen, "ZCOUNTRY")))
+        Assert.Equal("US Dollar", Shown(Dropdown(lScreen, "ZCURRENCY")))
         Assert.True(lScreen.cmdDeleteVariant.Enabled)
         Assert.False(lScreen.cmdSaveVariant.Enabled)
         lScreen.Close()
@@ -153,7 +153,7 @@ Public Class ScreenTests
         Assert.Equal({"Europe 2024-2025", "United States"}, VariantNames(lContainer))
         SelectVariant(lScreen, "Europe 2024-2025")
         SelectVariant(lScreen, "United States")
-        Assert.Equal("Italy", Dropdown(lScreen, "ZCOUNTRY").DisplayText)
+        Assert.Equal("Italy", Shown(Dropdown(lScreen, "ZCOUNTRY")))
         lScreen.Close()
     End Sub
 
@@ -175,7 +175,7 @@ Public Class ScreenTests
         Assert.Equal("Italy only", lScreen.cmbVariantList.Text)
         SelectVariant(lScreen, "United States")
         SelectVariant(lScreen, "Italy only")
-        Assert.Equal("Italy", Dropdown(lScreen, "ZCOUNTRY").DisplayText)
+        Assert.Equal("Italy", Shown(Dropdown(lScreen, "ZCOUNTRY")))
         lScreen.Close()
     End Sub
 
@@ -193,7 +193,7 @@ Public Class ScreenTests
         Assert.Equal({"Europe 2024-2025", "United States"}, VariantNames(lContainer))
         SelectVariant(lScreen, "Europe 2024-2025")
         SelectVariant(lScreen, "United States")
-        Assert.Equal("Italy", Dropdown(lScreen, "ZCOUNTRY").DisplayText)
+        Assert.Equal("Italy", Shown(Dropdown(lScreen, "ZCOUNTRY")))
         lScreen.Close()
     End Sub
 
@@ -229,7 +229,7 @@ Public Class ScreenTests
         Assert.Equal("United States", lShownName)
         Assert.Equal({"Europe 2024-2025", "USA"}, VariantNames(lContainer))
         SelectVariant(lScreen, "USA")
-        Assert.Equal("United States", Dropdown(lScreen, "ZCOUNTRY").DisplayText)
+        Assert.Equal("United States", Shown(Dropdown(lScreen, "ZCOUNTRY")))
         lScreen.Close()
     End Sub
 
@@ -237,17 +237,17 @@ Public Class ScreenTests
     Public Sub DisplayMenuSwitchesEveryDropdownAndTheChoiceOutlivesTheScreen()
         Dim lScreen As BExVarScreen = OpenScreen(NewContainer(DataFile()))
         lScreen.BExTechTextDisplay1.SetDefaultMode(BExTechTextDisplay.DisplayMode.KeyText)
-        Assert.Equal("[DE] Germany", Dropdown(lScreen, "ZCOUNTRY").DisplayText)
-        Assert.Equal("[2024] 2024 - [2025] 2025", Dropdown(lScreen, "ZYEARS").DisplayText)
+        Assert.Equal("[DE] Germany", Shown(Dropdown(lScreen, "ZCOUNTRY")))
+        Assert.Equal("[2024] 2024 - [2025] 2025", Shown(Dropdown(lScreen, "ZYEARS")))
         lScreen.BExTechTextDisplay1.SetDefaultMode(BExTechTextDisplay.DisplayMode.Key)
-        Assert.Equal("DE", Dropdown(lScreen, "ZCOUNTRY").DisplayText)
+        Assert.Equal("DE", Shown(Dropdown(lScreen, "ZCOUNTRY")))
         lScreen.cmdCheck.PerformClick()
         lScreen.Close()
         Dim lAgain As BExVarScreen = OpenScreen(NewContainer(DataFile()))
-        Assert.Equal("DE", Dropdown(lAgain, "ZCOUNTRY").DisplayText)
+        Assert.Equal("DE", Shown(Dropdown(lAgain, "ZCOUNTRY")))
         lAgain.BExTechTextDisplay1.SetDefaultMode(BExTechTextDisplay.DisplayMode.Text)
         lAgain.cmdCheck.PerformClick()
-        Assert.Equal("Germany", Dropdown(lAgain, "ZCOUNTRY").DisplayText)
+        Assert.Equal("Germany", Shown(Dropdown(lAgain, "ZCOUNTRY")))
         lAgain.Close()
     End Sub
 
@@ -267,7 +267,7 @@ Public Class ScreenTests
         Dropdown(lScreen, "ZCCNODE").Controls.OfType(Of Button).Single().PerformClick()
         Assert.Equal({"ALL=All Cost Centers", "ADMIN=Administration", "CC1000=Finance", "CC2000=Production"}, lOffered.ToArray())
         Assert.Equal("0COSTCENTER (CC_STANDARD)", lCaption)
-        Assert.Equal("Administration", Dropdown(lScreen, "ZCCNODE").DisplayText)
+        Assert.Equal("Administration", Shown(Dropdown(lScreen, "ZCCNODE")))
         lScreen.cmdOk.PerformClick()
         Assert.Equal("I EQ ADMIN", Values(lContainer, "ZCCNODE").Substring(0, 10))
         Assert.Equal("0HIER_NODE", CType(lContainer.SingleVariables("ZCCNODE"), BExVariable).VariableValues.Cast(Of BExValue).Single().GetValue.HighInt)
@@ -286,7 +286,7 @@ Public Class ScreenTests
                                                                           End Sub)
         Dropdown(lScreen, "ZCOUNTRY").Controls.OfType(Of Button).Single().PerformClick()
         Assert.Equal("Select at most one value.", lError)
-        Assert.Equal("Germany", Dropdown(lScreen, "ZCOUNTRY").DisplayText)
+        Assert.Equal("Germany", Shown(Dropdown(lScreen, "ZCOUNTRY")))
         lScreen.Close()
     End Sub
 
