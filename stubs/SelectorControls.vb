@@ -15,7 +15,7 @@ Namespace com.sap.bi.et.selector
         Implements ISelSelector
 
         Private WithEvents pText As New EntryBox
-        Private WithEvents pButton As New Button With {.Text = "...", .Dock = DockStyle.Right, .Width = 24}
+        Private WithEvents pButton As New Button With {.Text = "...", .Dock = DockStyle.Right, .Width = 24, .Font = New Font(FontFamily.GenericSansSerif, 6)}
         Private pContext As SelContext
         Private pSelections As ISelFullSelectedValues = New SelSelectedValues("")
         Private pShownText As String = ""
