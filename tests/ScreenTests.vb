@@ -137,6 +137,15 @@ Public Class ScreenTests
         iScreen.cmbVariantList.SelectedItem = iScreen.cmbVariantList.Items.Cast(Of Object).First(Function(lItem) lItem.ToString() = iName)
     End Sub
 
+    ''' <summary>
+    ''' Loads another variant, then iName, and returns the country the screen shows for it.
+    ''' </summary>
+    Private Shared Function CountryOfVariant(ByVal iScreen As BExVarScreen, ByVal iName As String) As String
+        SelectVariant(iScreen, "Europe 2024-2025")
+        SelectVariant(iScreen, iName)
+        Return Shown(Dropdown(iScreen, "ZCOUNTRY"))
+    End Function
+
     Private Shared Function VariantNames(ByVal iContainer As BExVariables) As String()
         iContainer.LoadVariants()
         Return iContainer.Variants.Values.Cast(Of String).OrderBy(Function(lName) lName).ToArray()
@@ -151,9 +160,7 @@ Public Class ScreenTests
         Assert.True(lScreen.cmdSaveVariant.Enabled)
         lScreen.cmdSaveVariant.PerformClick()
         Assert.Equal({"Europe 2024-2025", "United States"}, VariantNames(lContainer))
-        SelectVariant(lScreen, "Europe 2024-2025")
-        SelectVariant(lScreen, "United States")
-        Assert.Equal("Italy", Shown(Dropdown(lScreen, "ZCOUNTRY")))
+        Assert.Equal("Italy", CountryOfVariant(lScreen, "United States"))
         lScreen.Close()
     End Sub
 
@@ -173,9 +180,7 @@ Public Class ScreenTests
         Assert.False(lOkEnabledWhenBlank)
         Assert.Equal({"Europe 2024-2025", "Italy only", "United States"}, VariantNames(lContainer))
         Assert.Equal("Italy only", lScreen.cmbVariantList.Text)
-        SelectVariant(lScreen, "United States")
-        SelectVariant(lScreen, "Italy only")
-        Assert.Equal("Italy", Shown(Dropdown(lScreen, "ZCOUNTRY")))
+        Assert.Equal("Italy", CountryOfVariant(lScreen, "Italy only"))
         lScreen.Close()
     End Sub
 
@@ -191,9 +196,7 @@ Public Class ScreenTests
                                      End Sub)
         lScreen.cmdSaveAs.PerformClick()
         Assert.Equal({"Europe 2024-2025", "United States"}, VariantNames(lContainer))
-        SelectVariant(lScreen, "Europe 2024-2025")
-        SelectVariant(lScreen, "United States")
-        Assert.Equal("Italy", Shown(Dropdown(lScreen, "ZCOUNTRY")))
+        Assert.Equal("Italy", CountryOfVariant(lScreen, "United States"))
         lScreen.Close()
     End Sub
 
