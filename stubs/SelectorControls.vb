@@ -172,10 +172,11 @@ Namespace com.sap.bi.et.selector
             Dim lPart As String = iPart.Trim()
             Dim lMatch As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(lPart, "^\[(.+?)\]|\[(.+?)\]$")
             If lMatch.Success Then Return lMatch.Groups(1).Value & lMatch.Groups(2).Value
-            For Each lHeld As String() In HeldValues(iContext)
+            Dim lHeldValues As ArrayList = HeldValues(iContext)
+            For Each lHeld As String() In lHeldValues
                 If lHeld(0) = lPart Then Return lPart
             Next
-            For Each lHeld As String() In HeldValues(iContext)
+            For Each lHeld As String() In lHeldValues
                 If String.Equals(lHeld(1), lPart, StringComparison.CurrentCultureIgnoreCase) Then Return lHeld(0)
             Next
             Return lPart
