@@ -775,7 +775,6 @@ Public NotInheritable Class BExVarPersonalize
         Dim lVarSelections As VariableSelections = CType(pSelectedItem.Tag, VariableSelections)
         Dim lSelectedValue As ISelFullSelectedValue = New SelSelectedValue
         lSelectedValue.ValueLowText = txtValue.Text
-        lSelectedValue.ValueLowInt = txtValue.Text
         lVarSelections.Selections = New SelSelectedValues("dummy")
         lVarSelections.Selections.Add(lSelectedValue)
         pSelectedItem.Tag = lVarSelections

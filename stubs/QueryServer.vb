@@ -2,7 +2,6 @@
 ' sample.xml): data providers, application settings, variables with their values, the values each InfoObject
 ' holds, and saved variants. It checks values, stores variants and personalization in memory for the run, and
 ' answers value help. Once the data file is gone, every server call throws BExConnectionLostException.
-Imports System.Xml.Linq
 Imports com.sap.bi.et.analyzer.api.variables
 Imports com.sap.bi.et.common
 Imports com.sap.bi.et.Communication
@@ -262,7 +261,7 @@ Namespace com.sap.bi.et.analyzer.api
                 eActiveHierarchy.Version = lVariable.Hierarchy.Version
                 eActiveHierarchy.HierDate = lVariable.Hierarchy.HierDate
             End If
-            Return New SelVHParameters With {.InfoObject = lVariable.ObjectName, .SessionHandle = lVariable.Handle, .VariableName = lVariable.Name}
+            Return New SelVHParameters With {.InfoObject = lVariable.ObjectName, .SessionHandle = lVariable.Handle}
         End Function
     End Class
 

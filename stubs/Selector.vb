@@ -205,7 +205,6 @@ Namespace com.sap.bi.et.selector.api
     Public Class SelVHParameters
         Public Property InfoObject() As String
         Public Property SessionHandle() As String
-        Public Property VariableName() As String
     End Class
 
     Public Class SelContext

@@ -199,7 +199,10 @@ Namespace com.sap.bi.et.selector
             lValue.ValueOperator = If(iHigh Is Nothing, "EQ", "BT")
             lValue.InfoObjectName = iContext.SelectionObject.TechName
             lValue.LowFlag = SELTLowHighFlag.FlagSet
-            lValue.ValueLowInt = iLow : lValue.ValueLowIntNC = iLow : lValue.ValueLowExt = iLow : lValue.ValueLowExtNC = iLow
+            lValue.ValueLowInt = iLow
+            lValue.ValueLowIntNC = iLow
+            lValue.ValueLowExt = iLow
+            lValue.ValueLowExtNC = iLow
             For Each lHeld As String() In HeldValues(iContext)
                 If lHeld(0) = iLow Then
                     lValue.ValueLowText = lHeld(1)
@@ -209,7 +212,10 @@ Namespace com.sap.bi.et.selector
             Next
             If iHigh IsNot Nothing Then
                 lValue.HighFlag = SELTLowHighFlag.FlagSet
-                lValue.ValueHighInt = iHigh : lValue.ValueHighIntNC = iHigh : lValue.ValueHighExt = iHigh : lValue.ValueHighExtNC = iHigh
+                lValue.ValueHighInt = iHigh
+                lValue.ValueHighIntNC = iHigh
+                lValue.ValueHighExt = iHigh
+                lValue.ValueHighExtNC = iHigh
             End If
             Return lValue
         End Function
