@@ -100,7 +100,7 @@ Namespace com.sap.bi.et.selector
         ''' Value help: the owner hands over a fresh context, then the selector dialog opens on it.
         ''' </summary>
         Private Sub pButton_Click(ByVal iSender As Object, ByVal iEventArgs As EventArgs) Handles pButton.Click
-            RaiseEvent ContextNeeded(Me)
+            If Not RefreshContext() Then Return
             Dim lDialog As New SelUIDialog With {.SelectorContext = pContext, .Selections = pSelections}
             If lDialog.ShowSelector() Then Selections = lDialog.Selections
         End Sub
@@ -116,9 +116,19 @@ Namespace com.sap.bi.et.selector
         Private Sub TakeTypedValues()
             Dim lTyped As String = pText.Text
             If pText.ReadOnly OrElse lTyped = pShownText Then Return
-            RaiseEvent ContextNeeded(Me)
+            If Not RefreshContext() Then Return
             Selections = SelValueHelp.Parse(lTyped, pContext)
         End Sub
+
+        ''' <summary>
+        ''' Asks the owner for a fresh context. False when its answer brings none, as when the owner's server call
+        ''' failed: then the query server is not asked again.
+        ''' </summary>
+        Private Function RefreshContext() As Boolean
+            Dim lOldContext As SelContext = pContext
+            RaiseEvent ContextNeeded(Me)
+            Return pContext IsNot lOldContext
+        End Function
     End Class
 
     ''' <summary>

@@ -293,12 +293,21 @@ Public Class ScreenTests
         lScreen.Close()
     End Sub
 
-    <Fact>
-    Public Sub ALostConnectionEndsTheDialogWithAbortAndTheExceptionInTag()
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub ALostConnectionEndsTheDialogWithAbortAndTheExceptionInTag(ByVal iByTab As Boolean)
         Dim lFile As String = DataFile()
         Dim lScreen As BExVarScreen = OpenScreen(NewContainer(lFile))
         IO.File.Delete(lFile)
-        lScreen.cmdCheck.PerformClick()
+        If iByTab Then
+            ' Tab leaves a typed value, which needs a fresh context first.
+            Dim lBox As TextBox = Dropdown(lScreen, "ZCOUNTRY").Controls.OfType(Of TextBox).Single()
+            lBox.Text = "FR"
+            Raise(lBox, "OnLeave", EventArgs.Empty)
+        Else
+            lScreen.cmdCheck.PerformClick()
+        End If
         Assert.Equal(DialogResult.Abort, lScreen.DialogResult)
         Assert.IsType(Of BExApplication.BExConnectionLostException)(lScreen.Tag)
         lScreen.Close()
