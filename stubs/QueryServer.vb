@@ -11,6 +11,8 @@ Namespace com.sap.bi.et.analyzer.api
 
     Public Class BExQueryServer
         Friend Const cMessageClass As String = "BEXVAR"
+        ''' <summary>The handle of common variables, which no data provider has.</summary>
+        Private Const cCommonHandle As String = "COMMON"
 
         ''' <summary>
         ''' Message number to short text and long text, with &amp;1 variable, &amp;2 value or limit, &amp;3 InfoObject or count.
@@ -66,6 +68,7 @@ Namespace com.sap.bi.et.analyzer.api
                     .EntryType = CType([Enum].Parse(GetType(BExVariable.VariableEntryType), Attr(lElement, "entry", "OPTIONAL_ENTRY")), BExVariable.VariableEntryType),
                     .ParameterSelection = CType([Enum].Parse(GetType(BExVariable.VariableParameterSelection), Attr(lElement, "selection", "ParamInterval")), BExVariable.VariableParameterSelection),
                     .Personalized = If(CBool(Attr(lElement, "personalized", "false")), BExVariable.VariablePersonalization.Personalized, BExVariable.VariablePersonalization.NotPersonalized)}
+                If lVariable.Handle = "" Then lVariable.Handle = cCommonHandle
                 lVariable.QueryTitle = CStr(If(lQueries(lVariable.Handle), ""))
                 lVariable.Hierarchy.Name = Attr(lElement, "hierarchy", Nothing)
                 lVariable.Hierarchy.Version = Attr(lElement, "hierarchyVersion", "")

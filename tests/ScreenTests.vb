@@ -5,10 +5,11 @@ Public Class ScreenTests
 
     <Fact>
     Public Sub OpensOneRowPerShownVariableInRankOrderGroupedByDataProvider()
-        Dim lScreen As BExVarScreen = OpenScreen(NewContainer(DataFile()))
-        Assert.Equal({"Country(*)", "Calendar Year Interval", "Material Selection", "Currencies", "Key Date(*)", "Cost Center Hierarchy Node"}, Labels(lScreen).ToArray())
-        Dim lGroups As List(Of String) = lScreen.pnlAreaMiddle.Controls.OfType(Of GroupBox).Where(Function(lBox) lBox.Visible).Select(Function(lBox) lBox.Text).ToList()
-        Assert.Equal({"Cost Center Report (DP_COST)", "Sales Overview (DP_SALES)"}, lGroups.OrderBy(Function(lText) lText).ToArray())
+        ' The common variable, its handle left out, is ranked first.
+        Dim lScreen As BExVarScreen = OpenScreen(NewContainer(DataFile("handle=""COMMON"" rank=""7"" personalized=""true""", "rank=""0""")))
+        Assert.Equal({"Sales Organization", "Country(*)", "Calendar Year Interval", "Material Selection", "Currencies", "Key Date(*)", "Cost Center Hierarchy Node"}, Labels(lScreen).ToArray())
+        Dim lGroups As List(Of String) = lScreen.pnlAreaMiddle.Controls.OfType(Of GroupBox).Where(Function(lBox) lBox.Visible).OrderBy(Function(lBox) lBox.Top).Select(Function(lBox) lBox.Text).ToList()
+        Assert.Equal({"Common Variables", "Sales Overview (DP_SALES)", "Cost Center Report (DP_COST)"}, lGroups.ToArray())
         Assert.Equal("Germany", Shown(Dropdown(lScreen, "ZCOUNTRY")))
         Assert.Equal("2024 - 2025", Shown(Dropdown(lScreen, "ZYEARS")))
         Assert.Equal("20261215", lScreen.pnlAreaMiddle.Controls.OfType(Of TextBox).Single().Text)
@@ -47,7 +48,7 @@ Public Class ScreenTests
         Dim lText As String = IO.File.ReadAllText(lFile)
         If iFind.StartsWith("<queryserver") Then
             lText = lText.Replace(iFind, iReplace).Replace("query=""Sales Overview""", "query=""Sales Overview"" reuse=""true""") _
-                         .Replace("query=""Cost Center Report""", "query=""Cost Center Report"" reuse=""true""").Replace("handle=""""", "handle=""H1""")
+                         .Replace("query=""Cost Center Report""", "query=""Cost Center Report"" reuse=""true""").Replace("handle=""COMMON""", "handle=""H1""")
         Else
             lText = lText.Replace(" personalized=""true""", "").Replace("<variable ", "<variable personalized=""true"" ")
         End If
