@@ -229,11 +229,16 @@ Public NotInheritable Class BExVarScreen
                         ' The first group sits at the top of the panel. Later groups start 2 px
                         ' below the current row and push their rows 18 px down to clear the
                         ' caption. Example: rows at 16 and 46 leave pLocY at 76, so the next box
-                        ' starts at 78 and its first row at 94.
+                        ' starts at 78 and its first row at 94. Below cMaximumSize the footer and
+                        ' the form move down by those 18 px too, as they do for a row.
                         If pLocY > cIncrementValue Then
                             Me.pgrpVariables.Location = New System.Drawing.Point(0, pLocY + 2)
                             lGroupTop = pLocY + 2
                             pLocY = pLocY + 18
+                            If pLocY < cMaximumSize Then
+                                Me.pnlFooter.Location = New System.Drawing.Point(Me.pnlFooter.Location.X, Me.pnlFooter.Location.Y + 18)
+                                Me.Size = New System.Drawing.Size(Me.Width, Me.Height + 18)
+                            End If
                         Else
                             Me.pgrpVariables.Location = New System.Drawing.Point(0, 0)
                         End If

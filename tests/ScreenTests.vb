@@ -33,11 +33,16 @@ Public Class ScreenTests
         Dim lExtra As String = String.Concat(Enumerable.Range(10, 20).Select(Function(lRank) "<variable name=""ZEXTRA" & lRank & """ text=""Extra"" infoobject=""0MATERIAL"" handle=""H1"" rank=""" & lRank & """ />"))
         Dim lSmall As BExVarScreen = OpenScreen(NewContainer(DataFile()))
         Dim lLarge As BExVarScreen = OpenScreen(NewContainer(DataFile("<variant key=""VARIANT_EU""", lExtra & "<variant key=""VARIANT_EU""")))
+        Dim lOneRowGroups As BExVarScreen = OpenScreen(NewContainer(DataFile("handle=""H1"" rank=""2""", "handle=""H2"" rank=""2""", "handle=""H1"" rank=""4""", "handle=""H2"" rank=""4""", "handle=""H2"" rank=""5""", "handle=""H1"" rank=""5""")))
         Assert.True(lLarge.Height > lSmall.Height)
         Assert.True(lLarge.pnlAreaMiddle.DisplayRectangle.Height > lLarge.pnlAreaMiddle.ClientSize.Height)
         Assert.False(lSmall.pnlAreaMiddle.DisplayRectangle.Height > lSmall.pnlAreaMiddle.ClientSize.Height)
-        lSmall.Close()
-        lLarge.Close()
+        Assert.Equal(6, lOneRowGroups.pnlAreaMiddle.Controls.OfType(Of GroupBox).Count(Function(lBox) lBox.Visible))
+        For Each lScreen As BExVarScreen In {lSmall, lLarge, lOneRowGroups}
+            ' The rows' panel ends above the footer, whose buttons it would cover.
+            Assert.True(lScreen.pnlAreaMiddle.Bottom <= lScreen.pnlFooter.Top)
+            lScreen.Close()
+        Next
     End Sub
 
     <Theory>
