@@ -96,10 +96,13 @@ Partial Public Class BExSaveVariant
             Finally
                 'Fixing internal bug #1-B3JF5X
                 'Error message should not be thrown when saving the same variant as a new variant
-                Me.DialogResult = System.Windows.Forms.DialogResult.OK
-                pVarScreen.VariableContainer = pVariables
-                ' The screen selects the variant by the text just saved.
-                pVarScreen.SelectedVariant = lVariantText
+                ' A save that lost the connection keeps Abort, and the screen selects no variant.
+                If Me.DialogResult <> System.Windows.Forms.DialogResult.Abort Then
+                    Me.DialogResult = System.Windows.Forms.DialogResult.OK
+                    pVarScreen.VariableContainer = pVariables
+                    ' The screen selects the variant by the text just saved.
+                    pVarScreen.SelectedVariant = lVariantText
+                End If
                 'End of the fix #1-B3JF5X
                 Me.Close()
             End Try

@@ -128,7 +128,7 @@ Partial Public Class BExServerError
         Dim lMsg As BExMessage
         Dim lLongTextFileName As String
         ' MultiSelect is off, so at most one item is selected.
-        If Not Me.lstErrors.SelectedItems.Item(0) Is Nothing Then
+        If Me.lstErrors.SelectedItems.Count > 0 Then
             lMsg = CType(Me.lstErrors.SelectedItems(0).Tag, BExMessage)
             lLongTextFileName = GetLongText(lMsg)
             If lLongTextFileName <> "" Then

@@ -68,6 +68,12 @@ Public NotInheritable Class BExVarPersonalize
         Dim lItem As ListViewItem
         Dim lVariable As BExVariable
 
+        ' The widths of the form and its panels once it has scaled to its font are the reference
+        ' for ResizeControls; until then it leaves the panels alone.
+        pWidth = Me.Width
+        pLeftWidth = pnlLeft.Width
+        pRightWidth = pnlRight.Width
+
         If Not pVariables Is Nothing Then
             For Each lVariable In pVariables
                 If lVariable.Personalized = BExVariable.VariablePersonalization.NotPersonalized Then
@@ -212,7 +218,7 @@ Public NotInheritable Class BExVarPersonalize
                         lValue.VarHandle = lCurrentVariable.Handle
                         ' This runs after the parameter-selection branch so that, for hierarchy
                         ' nodes, HighInt always ends up holding the node's InfoObject name.
-                        ' InvokeSelector reads it back from HighInt into NodeIObjName.
+                        ' InvokeSelector and SetNewTag read it back from HighInt into NodeIObjName.
                         If lCurrentVariable.VarType = BExVariable.VariableType.VARTYP_HIERARCHY_NODE Then
                             lValue.HighInt = lSingleSelection.NodeIObjName
                         End If
@@ -382,9 +388,6 @@ Public NotInheritable Class BExVarPersonalize
 
 
         SetToolTip()
-
-        ' The initial width is the reference for ResizeControls.
-        pWidth = Me.Width
 
         pcbMoveRight.Image = BExSharedImageList.SmallImageList.Images(20)
         pcbMoveLeft.Image = BExSharedImageList.SmallImageList.Images(19)
@@ -703,6 +706,9 @@ Public NotInheritable Class BExVarPersonalize
             lSelection.ValueLowIntNC = lValue.GetValue.LowInt
             lSelection.ValueOperator = lValue.GetValue.Operator
             lSelection.ValueSign = lValue.GetValue.Sign
+            If iVariable.VarType = BExVariable.VariableType.VARTYP_HIERARCHY_NODE Then
+                lSelection.NodeIObjName = lValue.GetValue.HighInt
+            End If
             lSelections.Add(lSelection)
         Next
         Dim lVarSelections As New VariableSelections
@@ -785,8 +791,8 @@ Public NotInheritable Class BExVarPersonalize
         Dim newWidth As Integer = Me.Width
         Dim hscale As Double = CDbl(pWidth) / CDbl(Me.Width)
         If hscale <> 0 Then
-            pnlLeft.Width = pnlLeft.Width * hscale
-            pnlRight.Width = pnlRight.Width * hscale
+            pnlLeft.Width = pLeftWidth / hscale
+            pnlRight.Width = pRightWidth / hscale
         End If
     End Sub
     Private Sub HRealignFromNewLeftWidth(ByVal iNewLeftWidth As Integer, ByVal iNewLeftHeight As Integer)
@@ -794,6 +800,7 @@ Public NotInheritable Class BExVarPersonalize
     End Sub
 
     Private pWidth As Integer
+    Private pLeftWidth, pRightWidth As Integer
     Private Sub BExVarPersonalize_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         ResizeControls()
     End Sub

@@ -9,11 +9,15 @@ Public Class PersonalizeTests
 
     <Fact>
     Public Sub PersonalizedVariablesLeaveTheScreenWithTheirSelections()
-        Dim lContainer As BExVariables = NewContainer(DataFile())
+        ' The personalized node keeps its InfoObject name on OK, though its selections are never reopened.
+        Dim lContainer As BExVariables = NewContainer(DataFile("hierarchyDate=""20260101"" />", "hierarchyDate=""20260101"" personalized=""true""><value low=""ADMIN"" /></variable>"))
         Dim lScreen As BExVarScreen = OpenScreen(lContainer)
         Dim lLabels As New List(Of String)
+        Dim lRightMargin As Integer
         WhenShown(Of BExVarPersonalize)(
             Sub(lDialog)
+                ' The panels widen with the dialog as it scales to its font, as designed: 4 px of margin.
+                lRightMargin = lDialog.ClientSize.Width - lDialog.pnlRight.Right
                 lDialog.BExTechTextDisplay1.SetDefaultMode(BExTechTextDisplay.DisplayMode.TextKey)
                 Row(lDialog.ltvAvailableVariables, "Country [ZCOUNTRY]").Selected = True
                 lDialog.cmdMoveRight.PerformClick()
@@ -29,9 +33,11 @@ Public Class PersonalizeTests
                 lDialog.cmdOk.PerformClick()
             End Sub)
         lScreen.cmdPersonalize.PerformClick()
-        Assert.Equal({"Country [ZCOUNTRY]=Germany", "Sales Organization [ZSALESORG]=Sales Org. America"}, lLabels.OrderBy(Function(lText) lText).ToArray())
+        Assert.InRange(lRightMargin, 0, 8)
+        Assert.Equal({"Cost Center Hierarchy Node [ZCCNODE]=Administration", "Country [ZCOUNTRY]=Germany", "Sales Organization [ZSALESORG]=Sales Org. America"}, lLabels.OrderBy(Function(lText) lText).ToArray())
         Assert.Equal(BExVariable.VariablePersonalization.Personalized, CType(lContainer.SingleVariables("ZCOUNTRY"), BExVariable).Personalized)
         Assert.Equal("I EQ 2000", Values(lContainer, "ZSALESORG"))
+        Assert.Equal("0HIER_NODE", CType(lContainer.SingleVariables("ZCCNODE"), BExVariable).VariableValues.Cast(Of BExValue).Single().GetValue.HighInt)
         Assert.DoesNotContain("Country(*)", Labels(lScreen))
         Assert.Contains("Calendar Year Interval", Labels(lScreen))
         lScreen.Close()

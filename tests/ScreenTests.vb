@@ -191,6 +191,22 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
+    Public Sub SaveAsEndsWithAbortAndSelectsNoVariantWhenTheConnectionIsLostWhileSaving()
+        Dim lFile As String = DataFile()
+        Dim lScreen As BExVarScreen = OpenScreen(NewContainer(lFile))
+        Dim lDialogs As List(Of BExSaveVariant) = WhenShown(Of BExSaveVariant)(Sub(lDialog)
+                                                                                    lDialog.txtVariantName.Text = "Italy only"
+                                                                                    IO.File.Delete(lFile)
+                                                                                    lDialog.cmdOk.PerformClick()
+                                                                                End Sub)
+        lScreen.cmdSaveAs.PerformClick()
+        Assert.Equal(DialogResult.Abort, lDialogs.Single().DialogResult)
+        Assert.IsType(Of BExApplication.BExConnectionLostException)(lDialogs.Single().Tag)
+        Assert.Null(lScreen.SelectedVariant)
+        lScreen.Close()
+    End Sub
+
+    <Fact>
     Public Sub SaveAsCanOverwriteAVariantPickedFromItsList()
         Dim lContainer As BExVariables = NewContainer(DataFile())
         Dim lScreen As BExVarScreen = OpenScreen(lContainer)

@@ -8,7 +8,9 @@ Public Class ServicesTests
         Dim lScreen As BExVarScreen = OpenScreen(NewContainer(DataFile()))
         TypeInto(Dropdown(lScreen, "ZCOUNTRY"), "XX")
         Dim lBefore As String() = IO.Directory.GetFiles(IO.Path.GetTempPath(), "BExError_*.html")
+        Dim lWithoutSelection As Exception = Nothing
         WhenShown(Of BExServerError)(Sub(lErrors)
+                                         lWithoutSelection = Record.Exception(Sub() Raise(lErrors.lstErrors, "OnDoubleClick", EventArgs.Empty))
                                          lErrors.lstErrors.Items(0).Selected = True
                                          ' Mono's Process.Start cannot hand the written file to a browser here, and throws.
                                          Try
@@ -18,6 +20,7 @@ Public Class ServicesTests
                                          lErrors.Close()
                                      End Sub)
         lScreen.cmdCheck.PerformClick()
+        Assert.Null(lWithoutSelection)
         Dim lWritten As String = IO.Directory.GetFiles(IO.Path.GetTempPath(), "BExError_*.html").Except(lBefore).Single()
         Assert.Contains("Variable Country takes the values of InfoObject 0COUNTRY, and XX is not one of them.", IO.File.ReadAllText(lWritten))
         lScreen.Close()
