@@ -7,6 +7,9 @@ Partial Class BExVarScreen
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            ' The shared exception events added in New no longer reach a disposed screen.
+            RemoveHandler AppDomain.CurrentDomain.UnhandledException, AddressOf AppDomainUnhandledException
+            RemoveHandler Application.ThreadException, AddressOf OnGuiUnhandledException
         End If
         MyBase.Dispose(disposing)
     End Sub

@@ -723,6 +723,10 @@ Public NotInheritable Class BExVarScreen
     ''' the sizes captured in Load, so a rebuild starts from the designed layout.
     ''' </summary>
     Private Sub InitSizes()
+        ' The removed row controls are disposed, all but the designer's placeholder group box.
+        For Each lControl As Control In Me.pnlAreaMiddle.Controls.Cast(Of Control).ToArray()
+            If lControl IsNot Me.grpVariables Then lControl.Dispose()
+        Next
         Me.pnlAreaMiddle.Controls.Clear()
         pLocX = 8
         pLocY = 16
@@ -884,6 +888,7 @@ Public NotInheritable Class BExVarScreen
         eHeight = CInt(lSize.Height)
         lGraphics.Dispose()
         lBitmap.Dispose()
+        lFont.Dispose()
 
     End Sub
 
@@ -1024,7 +1029,7 @@ Public NotInheritable Class BExVarScreen
     End Function
 
     ''' <summary>
-    ''' Baseline for change tracking: the values seen so far from the dropdown named by
+    ''' Baseline for change tracking: the latest values seen from the dropdown named by
     ''' lSenderTechNamePrev.
     ''' </summary>
     Private lSelectionPrev As ISelFullSelectedValues = New SelSelectedValues("dummy")
@@ -1067,6 +1072,7 @@ Public NotInheritable Class BExVarScreen
                         End If
                         Dim lValue As ISelFullSelectedValue
 
+                        lSelectionPrev = New SelSelectedValues("dummy")
                         For Each lValue In lSelctions
                             lSelectionPrev.Add(lValue)
                         Next
