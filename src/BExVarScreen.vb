@@ -79,8 +79,8 @@ Public NotInheritable Class BExVarScreen
     Public Sub New(ByVal iVariableContainer As BExVariables)
         MyBase.New()
         InitializeComponent()
-        pLocX = 8
-        pLocY = 16
+        pLocX = cInitialLocationX
+        pLocY = cInitialLocationY
 
         Init()
         pVariables = iVariableContainer
@@ -90,7 +90,7 @@ Public NotInheritable Class BExVarScreen
     End Sub
 #End Region
 
-#Region "Properites"
+#Region "Properties"
 
     Friend Property VariableContainer() As BExVariables
         Get
@@ -151,19 +151,19 @@ Public NotInheritable Class BExVarScreen
     End Sub
 
     Private Sub BuildScreenControls(Optional ByVal iClearAndBuild As Boolean = False)
-        Dim lResult As Boolean
-        Dim lIteam As Integer
+        Dim lNoRowRendered As Boolean
+        Dim lIndex As Integer
         Dim lPersVarCount As Integer
         Dim lGroupTop As Integer
-        Dim lTempVar As String
+        Dim lLastHandle As String
         Dim lVarScreenNeeded As Boolean
         Dim lMidpartHide As Boolean
-        Dim lTest As Boolean
+        Dim lRepaint As Boolean
 
         lPersVarCount = 0
         lGroupTop = 0
-        lResult = True
-        lTest = False
+        lNoRowRendered = True
+        lRepaint = False
         lMidpartHide = False
         lVarScreenNeeded = True
         pSelChanged = False
@@ -190,9 +190,8 @@ Public NotInheritable Class BExVarScreen
                     lNextVariable = CType(lTempSortList.GetByIndex(jLoopIndex + 1), BExVariable)
 
                     If lNextVariable.Rank < lSingleVariable.Rank Then
-                        Dim tempVariable As BExVariable = CType(lTempSortList.GetByIndex(jLoopIndex), BExVariable)
                         lTempSortList.SetByIndex(jLoopIndex, lTempSortList.GetByIndex(jLoopIndex + 1))
-                        lTempSortList.SetByIndex(jLoopIndex + 1, tempVariable)
+                        lTempSortList.SetByIndex(jLoopIndex + 1, lSingleVariable)
 
                     End If
                 Next
@@ -205,9 +204,9 @@ Public NotInheritable Class BExVarScreen
             Else
                 lVarScreenNeeded = (VariableContainer.Application.Properties.SetVarValuesFromRange.Equals(""))
             End If
-            For lIteam = 0 To lTempSortList.Count - 1
+            For lIndex = 0 To lTempSortList.Count - 1
 
-                lSingleVariable = CType(lTempSortList.GetByIndex(lIteam), BExVariable)
+                lSingleVariable = CType(lTempSortList.GetByIndex(lIndex), BExVariable)
                 'The check avoids calling SaveAndReuseVariable(), which is rather expensive
                 If Not lVarScreenNeeded Then
                     ' lMidpartHide is reassigned only when no variable screen is needed. With
@@ -218,12 +217,12 @@ Public NotInheritable Class BExVarScreen
                 ' values and the variable is COMMON or personalized variables are shown. All other
                 ' variables are only counted.
                 If lMidpartHide = False And (lSingleVariable.Personalized = BExVariable.VariablePersonalization.COMMON Or pVariables.Application.ShowPersVariable) Then
-                    lResult = False
+                    lNoRowRendered = False
                     ' A new group box starts whenever the handle differs from the last rendered
                     ' variable's handle. Variables with one handle therefore share a box only
                     ' while they are adjacent in rank order.
-                    If lTempVar <> lSingleVariable.Handle Then
-                        lTempVar = lSingleVariable.Handle
+                    If lLastHandle <> lSingleVariable.Handle Then
+                        lLastHandle = lSingleVariable.Handle
                         pgrpVariables = New GroupBox
                         Me.pgrpVariables.FlatStyle = System.Windows.Forms.FlatStyle.System
                         ' The first group sits at the top of the panel. Later groups start 2 px
@@ -287,20 +286,20 @@ Public NotInheritable Class BExVarScreen
                 Me.Size = New System.Drawing.Size(Me.Width + 15, Me.Height)
             End If
 
-            ' lTest requests a hide/show after drawing resumes. This happens when the number of
-            ' unrendered variables changed or the form is not centred on the primary screen.
+            ' lRepaint requests a hide/show after drawing resumes. This happens when the number
+            ' of unrendered variables changed or the form is not centred on the primary screen.
             If Not (lPersVarCount = pPersVarCount) Or (Not (Me.Top = (System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height - Me.Height) / 2) Or Not (Me.Left = (System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width - Me.Width) / 2)) Then
-                lTest = True
+                lRepaint = True
                 pPersVarCount = lPersVarCount
             End If
 
-            ' lResult is still True only when no row was rendered. The values are then submitted
-            ' without showing anything, and the dialog ends with OK.
-            If lResult Then
+            ' When no row was rendered, the values are submitted without showing anything, and the
+            ' dialog ends with OK.
+            If lNoRowRendered Then
                 pVariables.SubmitVariables()
                 Me.DialogResult = System.Windows.Forms.DialogResult.OK
                 Return
-            End If    '    If lResult = True Then
+            End If    '    If lNoRowRendered = True Then
 
             ' lSingleVariable here is the last variable in rank order, whether rendered or not.
             pQueryTitle = lSingleVariable.QueryTitle
@@ -318,8 +317,8 @@ Public NotInheritable Class BExVarScreen
 
         ' Toggling Visible repaints the whole form after WM_SETREDRAW held back drawing during the
         ' rebuild.
-        If lTest Then
-            lTest = False
+        If lRepaint Then
+            lRepaint = False
             Me.Visible = False
             Me.Visible = True
             Me.Focus()
@@ -377,13 +376,13 @@ Public NotInheritable Class BExVarScreen
     End Function
 
     Private Sub SetChangedFalse()
-        Dim liter As ComboBoxEntry
-        liter = CType(cmbVariantList.SelectedItem, ComboBoxEntry)
-        If liter.Changed Then
+        Dim lEntry As ComboBoxEntry
+        lEntry = CType(cmbVariantList.SelectedItem, ComboBoxEntry)
+        If lEntry.Changed Then
             Return
         End If
-        For Each liter In cmbVariantList.Items
-            If liter.Changed Then
+        For Each lEntry In cmbVariantList.Items
+            If lEntry.Changed Then
                 Exit For
             End If
         Next
@@ -391,18 +390,18 @@ Public NotInheritable Class BExVarScreen
         ' cut unless the marker is at position 0, e.g. "Q1 (Changed)" becomes "Q1 ".
         Dim lKey, lText As String
         Dim lPos As Int32
-        lKey = liter.Key
-        lText = liter.ToString()
-        cmbVariantList.Items.Remove(liter)
+        lKey = lEntry.Key
+        lText = lEntry.ToString()
+        cmbVariantList.Items.Remove(lEntry)
         lPos = lText.LastIndexOf("(Changed)")
 
         If lPos > 0 Then
             lText = lText.Substring(0, lPos)
         End If
-        liter = New ComboBoxEntry(lKey, lText)
-        liter.Text = lText
-        liter.Changed = False
-        cmbVariantList.Items.Add(liter)
+        lEntry = New ComboBoxEntry(lKey, lText)
+        lEntry.Text = lText
+        lEntry.Changed = False
+        cmbVariantList.Items.Add(lEntry)
     End Sub
 
     ''' <summary>
@@ -410,8 +409,8 @@ Public NotInheritable Class BExVarScreen
     ''' previous variant's.
     ''' </summary>
     Private Sub cmbVariantList_SelectedValueChanged(ByVal iSender As Object, ByVal iEventArgs As System.EventArgs) Handles cmbVariantList.SelectedValueChanged
-        lSelectionPrev = New SelSelectedValues("dummy")
-        lSenderTechNamePrev = ""
+        pSelectionPrev = New SelSelectedValues("dummy")
+        pSenderTechNamePrev = ""
         pSelChanged = False
         SetValuesFromVariant()
         EnableDisablePics()
@@ -527,9 +526,8 @@ Public NotInheritable Class BExVarScreen
     Private Sub ContextNeed(ByVal iSender As Object)
         Dim lActiveHierarchy As BExVariables.ActiveHierarchy = New BExVariables.ActiveHierarchy
         Dim lNewContext As SelContext
-        Dim eDisplayFormat As System.Globalization.DateTimeFormatInfo
+        Dim lDateFormat As System.Globalization.DateTimeFormatInfo
         Dim lHierDate As Date
-        Dim lString As String
         Dim lCurrentDropDown As SelUICtrlDDBox
         Dim lBExVariable As BExVariable
         Dim lF4Parameter As SelVHParameters
@@ -540,19 +538,18 @@ Public NotInheritable Class BExVarScreen
             SetVariableContainer()
 
             lCurrentDropDown = CType(iSender, SelUICtrlDDBox)
-            lBExVariable = CType(CType(iSender, Control).Tag, BExVariable)
+            lBExVariable = CType(lCurrentDropDown.Tag, BExVariable)
             ' lActiveHierarchy is read after this call for its Name, Version and HierDate.
             lF4Parameter = pVariables.GetF4Parameters(lBExVariable.name, lActiveHierarchy)
             pActiveHierName = lActiveHierarchy.Name
-            If (lString = Nothing) Then lString = ""
             Dim lCultureInfo As Globalization.CultureInfo
             ' CreateSpecificCulture returns a writable copy, so setting ShortDatePattern does not
             ' change the thread's culture. ParseExact with "d" then expects HierDate in yyyyMMdd
             ' form. An empty HierDate leaves lHierDate at Date's default.
             lCultureInfo = System.Globalization.CultureInfo.CreateSpecificCulture(System.Threading.Thread.CurrentThread.CurrentCulture.Name)
-            eDisplayFormat = lCultureInfo.DateTimeFormat
-            eDisplayFormat.ShortDatePattern = "yyyyMMdd"
-            If Not (lActiveHierarchy.HierDate Is Nothing) AndAlso lActiveHierarchy.HierDate <> "" Then lHierDate = [Date].ParseExact(lActiveHierarchy.HierDate, "d", eDisplayFormat)
+            lDateFormat = lCultureInfo.DateTimeFormat
+            lDateFormat.ShortDatePattern = "yyyyMMdd"
+            If Not (lActiveHierarchy.HierDate Is Nothing) AndAlso lActiveHierarchy.HierDate <> "" Then lHierDate = [Date].ParseExact(lActiveHierarchy.HierDate, "d", lDateFormat)
             lNewContext = com.sap.bi.et.selector.api.SELContextFactory.GetDefaultContext(lCurrentDropDown.SelectorContext.SelectionObject, _
                                                                                          lF4Parameter, _
                                                                                          lActiveHierarchy.Name, _
@@ -565,24 +562,24 @@ Public NotInheritable Class BExVarScreen
             End If
             lNewContext.SelectionObject.MaxRows = 100
             lNewContext.DisplayFormat = GetPresentationFormat(lBExVariable.name)
-            For iIndexSel As Int32 = 0 To lCurrentDropDown.Selections.Count - 1
+            For lIndex As Int32 = 0 To lCurrentDropDown.Selections.Count - 1
                 ' Without an active hierarchy every selection is tagged !FLATLIST with the LOW
                 ' flag. With one, it gets the hierarchy name and the HIGH flag.
                 If pActiveHierName Is Nothing Then
-                    lCurrentDropDown.Selections(iIndexSel).HierName = "!FLATLIST"
-                    lCurrentDropDown.Selections(iIndexSel).HierNameFlag = SELTLowHighFlag.SEL_TLHFLAG_LOW
+                    lCurrentDropDown.Selections(lIndex).HierName = "!FLATLIST"
+                    lCurrentDropDown.Selections(lIndex).HierNameFlag = SELTLowHighFlag.SEL_TLHFLAG_LOW
                 Else
-                    lCurrentDropDown.Selections(iIndexSel).HierName = pActiveHierName
-                    lCurrentDropDown.Selections(iIndexSel).HierNameFlag = SELTLowHighFlag.SEL_TLHFLAG_HIGH
+                    lCurrentDropDown.Selections(lIndex).HierName = pActiveHierName
+                    lCurrentDropDown.Selections(lIndex).HierNameFlag = SELTLowHighFlag.SEL_TLHFLAG_HIGH
                 End If
             Next
             lNewContext.Selections = lCurrentDropDown.Selections
             lCurrentDropDown.SelectorContext = lNewContext
             CType(lCurrentDropDown.SelectorContext.SelectionObject, ISelAttribute).MetaDataLoaded = False
 
-        Catch Exp As Exception
+        Catch ex As Exception
             Me.DialogResult = DialogResult.Abort
-            Me.Tag = Exp
+            Me.Tag = ex
         End Try
     End Sub
     ''' <summary>
@@ -610,13 +607,13 @@ Public NotInheritable Class BExVarScreen
     Private Sub DeleteVariant()
         If Me.cmbVariantList.SelectedItem Is Nothing Then Return
         Try
-            Dim liter As ComboBoxEntry
-            liter = CType(Me.cmbVariantList.SelectedItem, ComboBoxEntry)
-            Dim lKey As String = liter.Key
+            Dim lEntry As ComboBoxEntry
+            lEntry = CType(Me.cmbVariantList.SelectedItem, ComboBoxEntry)
+            Dim lKey As String = lEntry.Key
             If Microsoft.VisualBasic.MsgBoxResult.Yes = MsgBox(BExVariableTexts.DoYouWantToDeleteV1Variant(cmbVariantList.Text), MsgBoxStyle.YesNo, BExVariableTexts.DeleteVariant) Then
                 ButtonsEnabled(False)
                 pVariables.DeleteVariant(lKey)
-                Me.cmbVariantList.Items.Remove(liter)
+                Me.cmbVariantList.Items.Remove(lEntry)
                 pSelectedVariant = ""
                 cmbVariantList.Text = ""
             End If
@@ -655,8 +652,8 @@ Public NotInheritable Class BExVarScreen
     ''' </summary>
     Private Function GetDPName(ByVal iVariableHandle As String) As String
         Try
-            For Each lDataprovider As BExDataProvider In pVariables.Application.DataProviders
-                If lDataprovider.Request.Handle = iVariableHandle Then Return lDataprovider.name
+            For Each lDataProvider As BExDataProvider In pVariables.Application.DataProviders
+                If lDataProvider.Request.Handle = iVariableHandle Then Return lDataProvider.name
             Next
         Catch ex As Exception
             Return ""
@@ -728,8 +725,8 @@ Public NotInheritable Class BExVarScreen
             If lControl IsNot Me.grpVariables Then lControl.Dispose()
         Next
         Me.pnlAreaMiddle.Controls.Clear()
-        pLocX = 8
-        pLocY = 16
+        pLocX = cInitialLocationX
+        pLocY = cInitialLocationY
         Me.pnlFooter.Location = Me.pFooterLocation
         Me.Size = Me.pMySize
         Me.pnlAreaMiddle.Size = Me.pAreaMiddleSize
@@ -810,18 +807,18 @@ Public NotInheritable Class BExVarScreen
             If Not (pVariables.Variants Is Nothing) Then
                 Dim lHashVariants As Hashtable = CType(pVariables.Variants, Hashtable)
                 Dim lKey As String
-                Dim liter As ComboBoxEntry
+                Dim lEntry As ComboBoxEntry
                 cmbVariantList.Items.Clear()
 
                 cmbVariantList.Items.Add("")
                 For Each lKey In lHashVariants.Keys
-                    liter = New ComboBoxEntry(lKey, CStr(lHashVariants(lKey)))
+                    lEntry = New ComboBoxEntry(lKey, CStr(lHashVariants(lKey)))
 
-                    cmbVariantList.Items.Add(liter)
+                    cmbVariantList.Items.Add(lEntry)
                     If Not (pSelectedVariant Is Nothing) Then
                         If pSelectedVariant <> "" Then
                             If pSelectedVariant = CStr(lHashVariants(lKey)) Then
-                                cmbVariantList.SelectedItem = liter
+                                cmbVariantList.SelectedItem = lEntry
                             End If
 
                         End If
@@ -900,21 +897,19 @@ Public NotInheritable Class BExVarScreen
     ''' unchanged.
     ''' </summary>
     Public Function AdjustTextForDisplay(ByVal iText As String) As String
-        Dim lRemainingLenght, lWidthPerChar, lNumChars As Integer
-        Dim FontName As String = "Arial"
-        Dim FontSize As Integer = 10
+        Dim lRemainingLength, lWidthPerChar, lNumChars As Integer
+        Dim lFontName As String = "Arial"
+        Dim lFontSize As Integer = 10
         Dim lHeight As Integer
-        Dim lboxwidth As Integer = plblVariableDescription.Width
-        Dim lTextLenght As Integer
-        GetWidthFromText(iText, FontName, FontSize, lTextLenght, lHeight)
+        Dim lBoxWidth As Integer = plblVariableDescription.Width
+        Dim lTextLength As Integer
+        GetWidthFromText(iText, lFontName, lFontSize, lTextLength, lHeight)
 
-        If lTextLenght > lboxwidth Then
-            lRemainingLenght = lTextLenght - lboxwidth
-            lWidthPerChar = CInt(lTextLenght / iText.Length)
-            lNumChars = CInt(lRemainingLenght / lWidthPerChar)
-            Dim ltext1 As String = iText.Substring(0, iText.Length - (lNumChars + 2)) & "..."
-
-            Return ltext1
+        If lTextLength > lBoxWidth Then
+            lRemainingLength = lTextLength - lBoxWidth
+            lWidthPerChar = CInt(lTextLength / iText.Length)
+            lNumChars = CInt(lRemainingLength / lWidthPerChar)
+            Return iText.Substring(0, iText.Length - (lNumChars + 2)) & "..."
         End If
 
         Return iText
@@ -1020,7 +1015,6 @@ Public NotInheritable Class BExVarScreen
     End Sub
 
     Private Function IsSelectionSame(ByVal selectionA As ISelFullSelectedValues, ByVal selectionB As ISelFullSelectedValues) As Boolean
-        Dim IsSame As Boolean = True
         If (selectionA.Equals(selectionB)) Then
             Return True
         Else
@@ -1030,10 +1024,10 @@ Public NotInheritable Class BExVarScreen
 
     ''' <summary>
     ''' Baseline for change tracking: the latest values seen from the dropdown named by
-    ''' lSenderTechNamePrev.
+    ''' pSenderTechNamePrev.
     ''' </summary>
-    Private lSelectionPrev As ISelFullSelectedValues = New SelSelectedValues("dummy")
-    Private lSenderTechNamePrev As String = ""
+    Private pSelectionPrev As ISelFullSelectedValues = New SelSelectedValues("dummy")
+    Private pSenderTechNamePrev As String = ""
 
     ''' <summary>
     ''' Enables Save when a loaded variant's values change. Tracking runs only while a variant is
@@ -1044,24 +1038,23 @@ Public NotInheritable Class BExVarScreen
     Private Sub SelSelectionChanged(ByVal iSender As Object)
         ' Code to fix 1711765, to enable the save variant icon when the user changed the selection. For this we have to find
         ' out whether the selected values changed, which is challenging as there is no common API for all the selectors
-        Dim senderTechName As String = CType(CType(iSender, ISelSelector).SelectorContext.SelectionObject, ISelAttribute).TechName
+        Dim lSenderTechName As String = CType(CType(iSender, ISelSelector).SelectorContext.SelectionObject, ISelAttribute).TechName
         Try
             If SelectedVariant <> "" Then
 
                 If Not pSelChanged Then
 
                     Dim lSelector As ISelSelector = CType(iSender, ISelSelector)
-                    If Not lSelectionPrev Is Nothing Then
-                        If senderTechName <> lSenderTechNamePrev Then
-                            lSelectionPrev = Nothing
-                            lSelectionPrev = New SelSelectedValues("dummy")
+                    If Not pSelectionPrev Is Nothing Then
+                        If lSenderTechName <> pSenderTechNamePrev Then
+                            pSelectionPrev = New SelSelectedValues("dummy")
                         End If
                     End If
                     If Not lSelector.Selections Is Nothing Then
-                        Dim lSelctions As ISelFullSelectedValues = lSelector.Selections
-                        If lSelectionPrev.Count > 0 Then
-                            If senderTechName = lSenderTechNamePrev Then
-                                If Not IsSelectionSame(lSelctions, lSelectionPrev) Then
+                        Dim lSelections As ISelFullSelectedValues = lSelector.Selections
+                        If pSelectionPrev.Count > 0 Then
+                            If lSenderTechName = pSenderTechNamePrev Then
+                                If Not IsSelectionSame(lSelections, pSelectionPrev) Then
                                     pSelChanged = True
                                     cmdSaveVariant.Enabled = True
                                 Else
@@ -1072,11 +1065,11 @@ Public NotInheritable Class BExVarScreen
                         End If
                         Dim lValue As ISelFullSelectedValue
 
-                        lSelectionPrev = New SelSelectedValues("dummy")
-                        For Each lValue In lSelctions
-                            lSelectionPrev.Add(lValue)
+                        pSelectionPrev = New SelSelectedValues("dummy")
+                        For Each lValue In lSelections
+                            pSelectionPrev.Add(lValue)
                         Next
-                        lSenderTechNamePrev = senderTechName
+                        pSenderTechNamePrev = lSenderTechName
                     End If
                 End If
             End If
@@ -1418,48 +1411,48 @@ Public NotInheritable Class BExVarScreen
 
             'OK. No errors on the server
             Try
-                Dim lVariablList As New Hashtable
+                Dim lVariableList As New Hashtable
                 Dim lControl As Control
-                Dim lSelectionList As BExVarPersonalize.VariableSelections
+                Dim lVariableSelections As BExVarPersonalize.VariableSelections
                 Dim lSelUICtrlDDBox As SelUICtrlDDBox
-                Dim lButtonSelectedValue As ISelFullSelectedValue
-                Dim lButtonNewSelection As ISelFullSelectedValues
+                Dim lSelectedValue As ISelFullSelectedValue
+                Dim lSelections As ISelFullSelectedValues
                 For Each lControl In Me.pnlAreaMiddle.Controls
                     If (TypeOf lControl Is SelUICtrlDDBox) Then
                         lSelUICtrlDDBox = CType(lControl, SelUICtrlDDBox)
                         Dim lVariable As BExVariable = CType(lSelUICtrlDDBox.Tag, BExVariable)
-                        lButtonNewSelection = lSelUICtrlDDBox.Selections
+                        lSelections = lSelUICtrlDDBox.Selections
 
-                        lSelectionList = New BExVarPersonalize.VariableSelections
-                        lSelectionList.Variable = lVariable
-                        lSelectionList.Selections = lButtonNewSelection
-                        lVariablList.Add(lVariable, lSelectionList)
+                        lVariableSelections = New BExVarPersonalize.VariableSelections
+                        lVariableSelections.Variable = lVariable
+                        lVariableSelections.Selections = lSelections
+                        lVariableList.Add(lVariable, lVariableSelections)
 
                     ElseIf (TypeOf lControl Is System.Windows.Forms.TextBox) Then
                         Dim lTextBox As System.Windows.Forms.TextBox
                         lTextBox = CType(lControl, System.Windows.Forms.TextBox)
 
                         Dim lVariable As BExVariable = CType(lTextBox.Tag, BExVariable)
-                        lButtonNewSelection = New SelSelectedValues("dummy")
+                        lSelections = New SelSelectedValues("dummy")
 
-                        lButtonSelectedValue = New SelSelectedValue
+                        lSelectedValue = New SelSelectedValue
 
-                        lButtonSelectedValue.ValueLowText = lTextBox.Text
-                        lButtonSelectedValue.ValueLowInt = lTextBox.Text
+                        lSelectedValue.ValueLowText = lTextBox.Text
+                        lSelectedValue.ValueLowInt = lTextBox.Text
 
-                        lButtonNewSelection.Add(lButtonSelectedValue)
+                        lSelections.Add(lSelectedValue)
 
-                        lSelectionList = New BExVarPersonalize.VariableSelections
-                        lSelectionList.Variable = lVariable
-                        lSelectionList.Selections = lButtonNewSelection
-                        lVariablList.Add(lVariable, lSelectionList)
+                        lVariableSelections = New BExVarPersonalize.VariableSelections
+                        lVariableSelections.Variable = lVariable
+                        lVariableSelections.Selections = lSelections
+                        lVariableList.Add(lVariable, lVariableSelections)
 
                     End If
                 Next
 
                 Dim lPerso As BExVarPersonalize
 
-                lPerso = New BExVarPersonalize(pVariables, lVariablList, Me)
+                lPerso = New BExVarPersonalize(pVariables, lVariableList, Me)
                 If lPerso.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                     BuildScreenControls(True)
                     LoadVariants()
@@ -1483,7 +1476,7 @@ Public NotInheritable Class BExVarScreen
                 ButtonsEnabled(False)
                 SetVariableContainer()
                 Dim lVariantName, lVariantID As String
-                Dim lIsChecked As Boolean = pVariables.CheckVariables()
+                pVariables.CheckVariables()
                 If pVariables.Messages.Count > 0 Then
                     DisplayErrors()
                     Return
