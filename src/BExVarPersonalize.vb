@@ -155,11 +155,11 @@ Public NotInheritable Class BExVarPersonalize
         End If
     End Sub
 
-    Private Sub cmdMoveLeft_Click(ByVal iSender As Object, ByVal iEventargs As System.EventArgs) Handles cmdMoveLeft.Click
+    Private Sub cmdMoveLeft_Click(ByVal iSender As Object, ByVal iEventArgs As System.EventArgs) Handles cmdMoveLeft.Click
         MoveLeft()
     End Sub
 
-    Private Sub cmdMoveRight_Click(ByVal iSender As Object, ByVal iEventargs As System.EventArgs) Handles cmdMoveRight.Click
+    Private Sub cmdMoveRight_Click(ByVal iSender As Object, ByVal iEventArgs As System.EventArgs) Handles cmdMoveRight.Click
         MoveRight()
     End Sub
 
@@ -186,8 +186,6 @@ Public NotInheritable Class BExVarPersonalize
             If Trim(lItem.SubItems(1).Text) <> "" Then
                 With CType(lItem.Tag, VariableSelections)
                     lCurrentVariable = .Variable
-                End With
-                With CType(lItem.Tag, VariableSelections)
                     lSelections = .Selections
                 End With
                 If Not lSelections Is Nothing AndAlso lSelections.Count > 0 Then
@@ -247,8 +245,6 @@ Public NotInheritable Class BExVarPersonalize
             If Trim(lItem.SubItems(1).Text) <> "" Then
                 With CType(lItem.Tag, VariableSelections)
                     lCurrentVariable = .Variable
-                End With
-                With CType(lItem.Tag, VariableSelections)
                     lSelections = .Selections
                 End With
                 ' Only variables that were personalized when the dialog opened and have since been
@@ -527,10 +523,10 @@ Public NotInheritable Class BExVarPersonalize
     End Function
 
     Private Sub ltvPersonalizedVariables_DoubleClick(ByVal iSender As Object, ByVal iEventArgs As System.EventArgs) Handles ltvPersonalizedVariables.DoubleClick
-        Dim lNextItemLeft As Integer
-        Dim lCurrentItemXLeft As Integer = pX
-        Dim lCurrentItemXRight As Integer = 0
-        Dim lLastItemXRight As Integer = ltvPersonalizedVariables.Columns(0).Width
+        Dim lColumn As Integer
+        Dim lClickX As Integer = pX
+        Dim lColumnLeft As Integer = 0
+        Dim lColumnRight As Integer = ltvPersonalizedVariables.Columns(0).Width
 
         If pSelectedItem Is Nothing Then
             Exit Sub
@@ -543,16 +539,16 @@ Public NotInheritable Class BExVarPersonalize
              Not (lCurrentVariable.VarType = BExVariable.VariableType.VARTYP_UNIT) Then
             Exit Sub
         End If
-        For lNextItemLeft = 0 To ltvPersonalizedVariables.Columns.Count - 1
-            If lCurrentItemXLeft > lCurrentItemXRight AndAlso lCurrentItemXLeft < lLastItemXRight Then
-                pSubItemSelected = lNextItemLeft
+        For lColumn = 0 To ltvPersonalizedVariables.Columns.Count - 1
+            If lClickX > lColumnLeft AndAlso lClickX < lColumnRight Then
+                pSubItemSelected = lColumn
 
                 pSubItemText = pSelectedItem.SubItems(pSubItemSelected).Text
                 Exit For
             End If
-            lCurrentItemXRight = lLastItemXRight
+            lColumnLeft = lColumnRight
             ' The next column's right edge; after the last column the loop ends anyway.
-            lLastItemXRight = lLastItemXRight + ltvPersonalizedVariables.Columns((lNextItemLeft + 1) Mod ltvPersonalizedVariables.Columns.Count).Width
+            lColumnRight = lColumnRight + ltvPersonalizedVariables.Columns((lColumn + 1) Mod ltvPersonalizedVariables.Columns.Count).Width
         Next
         ' Column 0 holds the description and is never edited in place.
         If pSubItemSelected = 0 Then
@@ -561,7 +557,7 @@ Public NotInheritable Class BExVarPersonalize
 
         txtValue.Size = New Size(ltvPersonalizedVariables.Columns(pSubItemSelected).Width, pSelectedItem.Bounds.Bottom - pSelectedItem.Bounds.Top)
         ' The list lies in pnlRight, the editor on the form itself.
-        txtValue.Location = New Point(pnlRight.Left + ltvPersonalizedVariables.Location.X + lCurrentItemXRight, pnlRight.Top + ltvPersonalizedVariables.Location.Y + pSelectedItem.Bounds.Y)
+        txtValue.Location = New Point(pnlRight.Left + ltvPersonalizedVariables.Location.X + lColumnLeft, pnlRight.Top + ltvPersonalizedVariables.Location.Y + pSelectedItem.Bounds.Y)
         txtValue.Show()
         txtValue.Text = pSubItemText
         txtValue.SelectAll()
@@ -607,12 +603,6 @@ Public NotInheritable Class BExVarPersonalize
             Exit Sub
         End If
 
-        Dim lCurrentVariable As BExVariable
-
-        With CType(ltvPersonalizedVariables.SelectedItems(0).Tag, VariableSelections)
-            lCurrentVariable = .Variable
-        End With
-
         Dim lItem As ListViewItem = New ListViewItem(New String() {ltvPersonalizedVariables.SelectedItems(0).SubItems(0).Text, ltvPersonalizedVariables.SelectedItems(0).SubItems(1).Text})
         lItem.Tag = ltvPersonalizedVariables.SelectedItems(0).Tag
         ltvAvailableVariables.Items.AddRange(New ListViewItem() {lItem})
@@ -626,12 +616,6 @@ Public NotInheritable Class BExVarPersonalize
         If ltvAvailableVariables.SelectedItems.Count = 0 Then
             Exit Sub
         End If
-
-        Dim lCurrentVariable As BExVariable
-
-        With CType(ltvAvailableVariables.SelectedItems(0).Tag, VariableSelections)
-            lCurrentVariable = .Variable
-        End With
 
         Dim lItem As ListViewItem = New ListViewItem(New String() {ltvAvailableVariables.SelectedItems(0).SubItems(0).Text, ltvAvailableVariables.SelectedItems(0).SubItems(1).Text})
 
@@ -731,7 +715,6 @@ Public NotInheritable Class BExVarPersonalize
         pTechnicalNames = Not pTechnicalNames
 
         Dim lListViewItem As ListViewItem
-        Dim lVariableSelections As VariableSelections
 
         Dim lVariable As BExVariable
         For Each lListViewItem In ltvAvailableVariables.Items
@@ -788,11 +771,10 @@ Public NotInheritable Class BExVarPersonalize
 #End Region
 
     Private Sub ResizeControls()
-        Dim newWidth As Integer = Me.Width
-        Dim hscale As Double = CDbl(pWidth) / CDbl(Me.Width)
-        If hscale <> 0 Then
-            pnlLeft.Width = pLeftWidth / hscale
-            pnlRight.Width = pRightWidth / hscale
+        Dim lScale As Double = pWidth / Me.Width
+        If lScale <> 0 Then
+            pnlLeft.Width = pLeftWidth / lScale
+            pnlRight.Width = pRightWidth / lScale
         End If
     End Sub
     Private Sub HRealignFromNewLeftWidth(ByVal iNewLeftWidth As Integer, ByVal iNewLeftHeight As Integer)
