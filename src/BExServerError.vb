@@ -85,7 +85,7 @@ Partial Public Class BExServerError
         ' lParm(3) gives four elements, 0 to 3, one for each of MSGV1 to MSGV4.
         Dim lParm(3) As String
         Dim lFileName As String
-        Dim lReader As System.IO.StreamWriter
+        Dim lWriter As System.IO.StreamWriter
         If iMessage.Arbgb = "" Then
             GetLongText = ""
             Exit Function
@@ -104,9 +104,9 @@ Partial Public Class BExServerError
         End If
         ' A GUID in the name gives each request its own file in TEMP.
         lFileName = System.Environment.GetEnvironmentVariable("TEMP") + "\BExError_" + com.sap.bi.et.common.BExGUID.GetGuid25() + ".html"
-        lReader = New System.IO.StreamWriter(lFileName)
-        lReader.Write(lLongText)
-        lReader.Close()
+        lWriter = New System.IO.StreamWriter(lFileName)
+        lWriter.Write(lLongText)
+        lWriter.Close()
         GetLongText = lFileName
     End Function
 
@@ -124,7 +124,7 @@ Partial Public Class BExServerError
         End If
     End Sub
 
-    Private Sub ListView1_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstErrors.DoubleClick
+    Private Sub lstErrors_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstErrors.DoubleClick
         Dim lMsg As BExMessage
         Dim lLongTextFileName As String
         ' MultiSelect is off, so at most one item is selected.
